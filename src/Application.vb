@@ -507,8 +507,8 @@ Friend Class Application
                         If mHex.aEj(i).Dist > 0 And mHex.aEj(i).OD > 0 Then
 
                             .ExpansionBellows = True
-                            .BellowsDiameter = CF(mHex.aEj(0).OD - 2 * mHex.aEj(0).Tks)
-                            .BellowsThickness = CF(mHex.aEj(0).Tks)
+                            .BellowsDiameter = CF(mHex.aEj(i).OD - 2 * mHex.aEj(i).Tks)
+                            .BellowsThickness = CF(mHex.aEj(i).Tks)
 
                             With m_Dataset.Component("Shell:Expansion Joint:" & CStr(j))
                                 .ComponentName = "Shell:Expansion Joint:" & CStr(j)
@@ -628,7 +628,7 @@ Friend Class Application
                     .HubLength = CF(mHex.shell_cover.shell_flange.length - mHex.shell_cover.shell_flange.Tks)
                     .BoltCircleDiameter = CF(mHex.shell_cover.shell_flange.Bolts.bolt_circle)
                     .NumberOfBolts = mHex.shell_cover.shell_flange.Bolts.num_bolt
-                    .BoltHoleDiameter = CF(mHex.shell_cover.shell_flange.Bolts.OD)
+                    .BoltHoleDiameter = CF(mHex.shell_cover.shell_flange.Bolts.hole_OD)
                     If mHex.shell_cover.shell_flange.recessType = 2 Then
                         .GasketFacingDepth = CF(mHex.shell_cover.shell_flange.recessDepth)
                         .EdgeThickness = .EdgeThickness - .GasketFacingDepth
@@ -905,10 +905,9 @@ Friend Class Application
                                 End If
 
                             Case 2
-                                ' And binds before Or, so this branch runs for rear head types 2
-                                ' and 3 whatever the shell type, and for type 1 only on a kettle
-                                ' (Shell.mType = 6).
-                                If mHex.Shell.mType = 6 And mHex.rear_head.mType = 1 Or mHex.rear_head.mType = 2 Or mHex.rear_head.mType = 3 Then
+                                ' Only a kettle (Shell.mType = 6) with rear head type 1, 2 or 3
+                                ' takes the kettle formula.
+                                If mHex.Shell.mType = 6 And (mHex.rear_head.mType = 1 Or mHex.rear_head.mType = 2 Or mHex.rear_head.mType = 3) Then
                                     .Location = CF(GetDistSign(mHex.aNozzle(nCnt).Zone) * mHex.aNozzle(nCnt).Dist) - CF(mHex.Shell.CylinderLength) -
                                         CF(mHex.front_TS.Tks(1)) - lenReducer - lenKettle - lenReducer - CF(mHex.Shell.CylinderLength)
                                 Else
@@ -1893,9 +1892,9 @@ Friend Class Application
                                         Case 1
                                             NomDist = .front_head.OD
                                         Case 2
-                                            NomDist = .Shell.OD
-                                        Case 3
                                             NomDist = .rear_head.OD
+                                        Case 3
+                                            NomDist = .Shell.OD
                                     End Select
 
                                     For k = 1 To 10

@@ -943,6 +943,7 @@ Partial Public Class DrawingPackage
     Public Sub New(ByVal drawingName As String)
         ' Initial call is required by the Windows designer
         Me.New()
+        m_DrawingName = drawingName
         UserControl_ReadProperties(New Object())
     End Sub
 
