@@ -57,25 +57,22 @@ Namespace ATVInterfacesVB
         End Sub
 
         ''' <summary>
-        ''' The unit family of this name, or Nothing. A family's first unit is its SI unit, and the
-        ''' default of every unit set past the three the user picks from (0 US, 1 SI, 2 metric).
+        ''' The unit families by name. A family's first unit is its SI unit, and the default of
+        ''' every unit set past the three the user picks from (0 US, 1 SI, 2 metric).
         ''' </summary>
+        Public ReadOnly Units As New Dictionary(Of String, IATVUOMCls) From {
+            {"Length", New ATVUnitFamily({"m", "mm", "in", "ft"}, {1, 0.001, 0.0254, 0.3048}, {2, 0, 0})},
+            {"LengthShort", New ATVUnitFamily({"m", "mm", "in", "ft"}, {1, 0.001, 0.0254, 0.3048}, {2, 1, 1})},
+            {"Pressure", New ATVUnitFamily({"Pa", "psi", "bar", "kgf/cm2"}, {1, 6894.757293168, 100000, 98066.5}, {1, 0, 3})},
+            {"Temperature", New ATVUnitFamily({"K", "C", "F"}, {1, 1, 5 / 9}, {2, 1, 1}, {0, 273.15, 273.15 - 32 * 5 / 9})},
+            {"Weight", New ATVUnitFamily({"kgf", "lbf"}, {1, 0.45359237}, {1, 0, 0})},
+            {"Volume", New ATVUnitFamily({"m3", "ft3"}, {1, 0.028316846592}, {1, 0, 0})}}
+
+        ''' <summary>The unit family of this name, or Nothing.</summary>
         Public Function GetUom(ByVal family As String) As IATVUOMCls
-            Select Case family
-                Case "Length"
-                    Return New ATVUnitFamily({"m", "mm", "in", "ft"}, {1, 0.001, 0.0254, 0.3048}, {2, 0, 0})
-                Case "LengthShort"
-                    Return New ATVUnitFamily({"m", "mm", "in", "ft"}, {1, 0.001, 0.0254, 0.3048}, {2, 1, 1})
-                Case "Pressure"
-                    Return New ATVUnitFamily({"Pa", "psi", "bar", "kgf/cm2"}, {1, 6894.757293168, 100000, 98066.5}, {1, 0, 3})
-                Case "Temperature"
-                    Return New ATVUnitFamily({"K", "C", "F"}, {1, 1, 5 / 9}, {2, 1, 1}, {0, 273.15, 273.15 - 32 * 5 / 9})
-                Case "Weight"
-                    Return New ATVUnitFamily({"kgf", "lbf"}, {1, 0.45359237}, {1, 0, 0})
-                Case "Volume"
-                    Return New ATVUnitFamily({"m3", "ft3"}, {1, 0.028316846592}, {1, 0, 0})
-            End Select
-            Return Nothing
+            Dim found As IATVUOMCls = Nothing
+            Units.TryGetValue(family, found)
+            Return found
         End Function
     End Class
 
