@@ -23,17 +23,15 @@ Namespace ATVBEXStructure
         Public aEj(1) As engExpansionJoint
 
         Public Sub New()
-            For i As Integer = 0 To aNozzle.Length - 1
-                aNozzle(i) = New engNozzle
-            Next
-            For i As Integer = 0 To aBaffle.Length - 1
-                aBaffle(i) = New engBaffle
-            Next
-            For i As Integer = 0 To aSupport.Length - 1
-                aSupport(i) = New engSupport
-            Next
-            For i As Integer = 0 To aEj.Length - 1
-                aEj(i) = New engExpansionJoint
+            Fill(aNozzle)
+            Fill(aBaffle)
+            Fill(aSupport)
+            Fill(aEj)
+        End Sub
+
+        Private Shared Sub Fill(Of T As New)(ByVal records As T())
+            For i As Integer = 0 To records.Length - 1
+                records(i) = New T
             Next
         End Sub
 
