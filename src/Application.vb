@@ -270,7 +270,7 @@ Friend Class Application
                         ' feOD and fShellTks hold the shell part that shell nozzles attach to. For
                         ' a kettle that is the barrel's inside diameter.
                         feOD = .Diameter
-                        .Thickness = CF(mHex.Shell.Tks)
+                        .Thickness = CF(mHex.Shell.kettle_tks)
                         fShellTks = .Thickness
                         .Length = lenKettle
 
@@ -623,7 +623,7 @@ Friend Class Application
                     .EdgeThickness = CF(mHex.shell_cover.shell_flange.Tks)
                     .FlangeType = NORVEMEXFlangeType(mHex.shell_cover.shell_flange.mType, sType)
                     .FlangeTypeString = sType
-                    .LargeEndThickness = CF((mHex.shell_cover.shell_flange.hub_OD - mHex.shell_cover.Cover.OD + 2 * mHex.shell_cover.Tks)) / 2
+                    .LargeEndThickness = CF((mHex.shell_cover.shell_flange.hub_OD - mHex.shell_cover.OD + 2 * mHex.shell_cover.Tks)) / 2
                     .SmallEndThickness = CF(mHex.shell_cover.Tks)
                     .HubLength = CF(mHex.shell_cover.shell_flange.length - mHex.shell_cover.shell_flange.Tks)
                     .BoltCircleDiameter = CF(mHex.shell_cover.shell_flange.Bolts.bolt_circle)
@@ -981,7 +981,7 @@ Friend Class Application
                         .EdgeThickness = CF(mHex.aNozzle(nCnt).flange_tks)
                         .HubLength = CF(mHex.aNozzle(nCnt).hub_length)
                         .LargeEndHubDiameter = CF(mHex.aNozzle(nCnt).hub_OD)
-                        .LargeEndThickness = CF(mHex.aNozzle(nCnt).hub_OD - mHex.aNozzle(nCnt).ID)
+                        .LargeEndThickness = 0.5 * CF(mHex.aNozzle(nCnt).hub_OD - mHex.aNozzle(nCnt).ID)
                         .SmallEndThickness = 0.5 * CF(mHex.aNozzle(nCnt).OD - mHex.aNozzle(nCnt).ID)
 
                     End With
@@ -1000,7 +1000,7 @@ Friend Class Application
                 '/* Set up Nozzle Dome */
                 If mHex.aNozzle(nCnt).Dome.OD > 0 Then
 
-                    With m_Dataset.Component(sNozIdent, "Nozzle Dome", nElev2, "")
+                    With m_Dataset.Component(sDomeIdent, "Nozzle Dome", nElev2, "")
                         .ComponentName = sDomeIdent
                         With .NozzleDomeProperties
 

@@ -99,6 +99,7 @@ Public Class MappingTests
         With ds.Component("Shell:Cylinder:Shell")
             Assert.Equal(barrel, .Length, 6)
             Assert.Equal(0.976, .Diameter, 6)
+            Assert.Equal(0.012, .Thickness, 6)
         End With
     End Sub
 
@@ -164,6 +165,7 @@ Public Class MappingTests
             .Tks = 50 : .recessType = 2 : .recessDepth = 5 : .hub_OD = 700
         End With
         hex.shell_cover.shell_flange.Bolts.hole_OD = 26
+        hex.aNozzle(0).hub_OD = 240
 
         Dim ds = Map(hex).Dataset
 
@@ -174,6 +176,8 @@ Public Class MappingTests
             Assert.Equal(0.05, .LargeEndThickness, 6)
         End With
         Assert.Equal(0.026, ds.Component("Girth Flange:Flange:Shell Cover").FlangeProperties.BoltHoleDiameter, 6)
+        ' Half of the hub's 240 less the bore's 200.
+        Assert.Equal(0.02, ds.Component("Tube:Nozzle:0:Nozzle Flange", "Nozzle Flange").FlangeProperties.LargeEndThickness, 6)
     End Sub
 
     <Fact>
@@ -216,7 +220,7 @@ Public Class MappingTests
         End With
         Assert.Equal(0.3, ds.Component("Tube:Nozzle:0:Nozzle Pad", "Nozzle Pad").NozzlePadProperties.ReinforcingPadDiameter, 6)
         ' The dome cylinder is shortened by the front channel wall (10).
-        Assert.Equal(0.19, ds.Component("Tube:Nozzle:0", "Nozzle Dome").NozzleDomeProperties.CylinderLength, 6)
+        Assert.Equal(0.19, ds.Component("Tube:Nozzle:0:Nozzle Dome", "Nozzle Dome").NozzleDomeProperties.CylinderLength, 6)
         Assert.Equal(0.3, ds.Component("Tube:Nozzle:0:Vapour Belt", "Vapour Belt").BeltProperties.Width, 6)
         Assert.Null(ds.Component("Shell:Nozzle:0", "Nozzle").ComponentName)
     End Sub
