@@ -472,6 +472,8 @@ Partial Public Class DrawingPackage
 
         iUnit = FreeFile()
         FileOpen(iUnit, sFile, OpenMode.Output)
+        ' The file is closed in Finally, so an error from the host does not leave it open.
+        Try
 
         ' The title block is fixed text and does not depend on the current design.
         PrintLine(iUnit, " %%TITLE")
@@ -592,7 +594,7 @@ Partial Public Class DrawingPackage
         ' position, followed by one filler field.
         PrintLine(iUnit, " " & iUnitChoice.ToString("0.000000E+00") & " " & Head1.ToString("0.000000E+00") & " " & ShellType.ToString("0.000000E+00") & " " & Head2.ToString("0.000000E+00") & " " & i.ToString("0.000000E+00") & " 0.100000E-19")
 
-        PrintLine(iUnit, " " & CStr(mApp.GetScalar("ShlID", 0).Value("m").ToString()("0.000000E+00")) & " " & CStr(mApp.GetScalar("KetlID", 0).Value("m").ToString()("0.000000E+00")) & " " & CStr(mApp.GetScalar("TubeLng", 0).Value("m").ToString()("0.000000E+00")) & " " & CStr(mApp.GetResultScalar("TubePassNum", 0).Value("").ToString()("0.000000E+00")) & " " & j.ToString("0.000000E+00") & " 0.100000E-19")
+        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetScalar("ShlID", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetScalar("KetlID", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetScalar("TubeLng", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetResultScalar("TubePassNum", 0).Value("")).ToString("0.000000E+00")) & " " & j.ToString("0.000000E+00") & " 0.100000E-19")
         PrintLine(iUnit, " " & Tb2Tp.ToString("0.000000E+00") & " " & Tb1Tp.ToString("0.000000E+00") & " " & Shl2Tp.ToString("0.000000E+00") & " " & Shl1Tp.ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19")
 
         PrintLine(iUnit, "  7825.35      12082.8      16965.2     0.100000E-19 0.100000E-19 0.100000E-19")
@@ -734,15 +736,15 @@ Partial Public Class DrawingPackage
                 ZY = ZZX
                 Select Case ncsnm(ZZX)
                     Case 1
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case 2
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                          tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                          tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                         CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                         CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                          tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                          tbcsrel(ZZX).ToString("0.000000E+00"))
 
@@ -750,31 +752,31 @@ Partial Public Class DrawingPackage
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case 3
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
 
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case 4
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
@@ -782,44 +784,44 @@ Partial Public Class DrawingPackage
 
                     Case 5
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case Else
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(mApp.GetArray("NozDiamSS", False).Values(ZY, "m").ToString()("0.000000E+00")) & " " & _
+                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
@@ -857,14 +859,16 @@ Partial Public Class DrawingPackage
             PrintLine(iUnit, "  1.00000     0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
             PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
         Else
-            PrintLine(iUnit, "  0.00000     " & bafcut.ToString("0.000000E+00") & " " & CStr(mApp.GetResultScalar("BafCutPercDiam", 0).Value("").ToString()("0.000000E+00")) & " " & CStr(mApp.GetResultScalar("BafSpcCC", 0).Value("m").ToString()("0.000000E+00")) & " " & crossflow.ToString("0.000000E+00") & " " & CStr(mApp.GetResultScalar("BafNum", 0).Value("").ToString()("0.000000E+00")))
-            PrintLine(iUnit, " " & CStr(mApp.GetResultScalar("BafSpcIn", 0).Value("m").ToString()("0.000000E+00")) & " " & CStr(mApp.GetResultScalar("BafSpcOut", 0).Value("m").ToString()("0.000000E+00")) & " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
+            PrintLine(iUnit, "  0.00000     " & bafcut.ToString("0.000000E+00") & " " & CStr(CDbl(mApp.GetResultScalar("BafCutPercDiam", 0).Value("")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetResultScalar("BafSpcCC", 0).Value("m")).ToString("0.000000E+00")) & " " & crossflow.ToString("0.000000E+00") & " " & CStr(CDbl(mApp.GetResultScalar("BafNum", 0).Value("")).ToString("0.000000E+00")))
+            PrintLine(iUnit, " " & CStr(CDbl(mApp.GetResultScalar("BafSpcIn", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetResultScalar("BafSpcOut", 0).Value("m")).ToString("0.000000E+00")) & " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
         End If
 
         PrintLine(iUnit, " %%END GEOM")
 
 
-        FileClose(New Integer() {iUnit})
+        Finally
+            FileClose(New Integer() {iUnit})
+        End Try
 
         Return MakeTemporaryFile
     End Function
