@@ -192,9 +192,9 @@ Friend Class Application
         With m_Dataset
             ' These letters are reset at the end. Changes made in between only steer the nozzle
             ' mapping.
-            FrontHeadType = NORVEMEXFrontHeadType(mHex.front_head.mType)
-            ShellType = NORVEMEXShellType(mHex.Shell.mType)
-            RearHeadType = NORVEMEXRearHeadType(mHex.rear_head.mType)
+            FrontHeadType = TEMAFrontHeadType(mHex.front_head.mType)
+            ShellType = TEMAShellType(mHex.Shell.mType)
+            RearHeadType = TEMARearHeadType(mHex.rear_head.mType)
             .ExchangerType = FrontHeadType & ShellType & RearHeadType
             .NumberOfTubePasses = mHex.tube_layout.num_tube_passes
             ' Values other than 1 and 2 leave FrontHeadAtTop as it was.
@@ -326,7 +326,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.front_head.cover_flange.OD)
                     .InsideDiameter = CF(mHex.front_head.cover_flange.ID)
                     .EdgeThickness = CF(mHex.front_head.cover_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.front_head.cover_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.front_head.cover_flange.mType, sType)
                     .FlangeTypeString = sType
                     ' Hub thickness at the large end is (hub OD - bore)/2, with bore = OD - 2*Tks.
                     ' Example: hub 700, OD 620, Tks 10 give (700-620+20)/2 = 50.
@@ -354,7 +354,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.front_head.shell_flange.OD)
                     .InsideDiameter = CF(mHex.front_head.shell_flange.ID)
                     .EdgeThickness = CF(mHex.front_head.shell_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.front_head.shell_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.front_head.shell_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.front_head.shell_flange.hub_OD - mHex.front_head.OD + 2 * mHex.front_head.Tks)) / 2
                     .SmallEndThickness = CF(mHex.front_head.Tks)
@@ -407,7 +407,7 @@ Friend Class Application
                     ' /* Set up channel without head cover */
                     With .Component("Inlet Channel:Dished Head:Inlet Channel")
                         .ComponentName = "Inlet Channel:Dished Head:Inlet Channel"
-                        .DishedHeadType = NORVEMEXDishedHeadType(mHex.front_head.Cover.mType)
+                        .DishedHeadType = TEMADishedHeadType(mHex.front_head.Cover.mType)
                         .Thickness = CF(mHex.front_head.Cover.Tks)
                         .KnuckleRadius = CF(mHex.front_head.Cover.knuckle_radius)
                         .CrownRadius = CF(mHex.front_head.Cover.dish_radius)
@@ -423,7 +423,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.Shell.front_flange.OD)
                     .InsideDiameter = CF(mHex.Shell.front_flange.ID)
                     .EdgeThickness = CF(mHex.Shell.front_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.Shell.front_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.Shell.front_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.Shell.front_flange.hub_OD - mHex.Shell.OD + 2 * mHex.Shell.Tks)) / 2
                     .SmallEndThickness = CF(mHex.Shell.Tks)
@@ -447,7 +447,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.Shell.rear_flange.OD)
                     .InsideDiameter = CF(mHex.Shell.rear_flange.ID)
                     .EdgeThickness = CF(mHex.Shell.rear_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.Shell.rear_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.Shell.rear_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.Shell.rear_flange.hub_OD - mHex.Shell.OD + 2 * mHex.Shell.Tks)) / 2
                     .SmallEndThickness = CF(mHex.Shell.Tks)
@@ -470,7 +470,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.Shell.rear_flange.OD)
                     .InsideDiameter = CF(mHex.Shell.rear_flange.ID)
                     .EdgeThickness = CF(mHex.Shell.rear_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.Shell.rear_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.Shell.rear_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.Shell.rear_flange.hub_OD - mHex.Shell.OD + 2 * mHex.Shell.Tks)) / 2
                     .SmallEndThickness = CF(mHex.Shell.Tks)
@@ -577,7 +577,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.rear_head.shell_flange.OD)
                     .InsideDiameter = CF(mHex.rear_head.shell_flange.ID)
                     .EdgeThickness = CF(mHex.rear_head.shell_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.rear_head.shell_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.rear_head.shell_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.rear_head.shell_flange.hub_OD - mHex.rear_head.OD + 2 * mHex.rear_head.Tks)) / 2
                     .SmallEndThickness = CF(mHex.rear_head.Tks)
@@ -599,7 +599,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.rear_head.shell_flange.OD)
                     .InsideDiameter = CF(mHex.rear_head.shell_flange.ID)
                     .EdgeThickness = CF(mHex.rear_head.shell_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.rear_head.shell_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.rear_head.shell_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.rear_head.shell_flange.hub_OD - mHex.rear_head.OD + 2 * mHex.rear_head.Tks)) / 2
                     .SmallEndThickness = CF(mHex.rear_head.Tks)
@@ -621,7 +621,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.shell_cover.shell_flange.OD)
                     .InsideDiameter = CF(mHex.shell_cover.shell_flange.ID)
                     .EdgeThickness = CF(mHex.shell_cover.shell_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.shell_cover.shell_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.shell_cover.shell_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.shell_cover.shell_flange.hub_OD - mHex.shell_cover.OD + 2 * mHex.shell_cover.Tks)) / 2
                     .SmallEndThickness = CF(mHex.shell_cover.Tks)
@@ -645,7 +645,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.rear_head.shell_flange.OD)
                     .InsideDiameter = CF(mHex.rear_head.shell_flange.ID)
                     .EdgeThickness = CF(mHex.rear_head.shell_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.rear_head.shell_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.rear_head.shell_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.rear_head.shell_flange.hub_OD - mHex.rear_head.OD + 2 * mHex.rear_head.Tks)) / 2
                     .SmallEndThickness = CF(mHex.rear_head.Tks)
@@ -663,7 +663,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.rear_head.back_flange.OD)
                     .InsideDiameter = CF(mHex.rear_head.back_flange.ID)
                     .EdgeThickness = CF(mHex.rear_head.back_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.rear_head.back_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.rear_head.back_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.rear_head.back_flange.hub_OD - mHex.rear_head.OD + 2 * mHex.rear_head.Tks)) / 2
                     .SmallEndThickness = CF(mHex.rear_head.Tks)
@@ -681,7 +681,7 @@ Friend Class Application
                     .OutsideDiameter = CF(mHex.rear_head.cover_flange.OD)
                     .InsideDiameter = CF(mHex.rear_head.cover_flange.ID)
                     .EdgeThickness = CF(mHex.rear_head.cover_flange.Tks)
-                    .FlangeType = NORVEMEXFlangeType(mHex.rear_head.cover_flange.mType, sType)
+                    .FlangeType = TEMAFlangeType(mHex.rear_head.cover_flange.mType, sType)
                     .FlangeTypeString = sType
                     .LargeEndThickness = CF((mHex.rear_head.cover_flange.hub_OD - mHex.rear_head.OD + 2 * mHex.rear_head.Tks)) / 2
                     .SmallEndThickness = CF(mHex.rear_head.Tks)
@@ -735,7 +735,7 @@ Friend Class Application
                         .ComponentName = "Outlet Channel:Dished Head:Outlet Channel"
                         Select Case mHex.rear_head.mType
                             Case 5, 6, 7
-                                .DishedHeadType = NORVEMEXDishedHeadType(mHex.shell_cover.Cover.mType)
+                                .DishedHeadType = TEMADishedHeadType(mHex.shell_cover.Cover.mType)
                                 .Thickness = CF(mHex.shell_cover.Cover.Tks)
                                 .KnuckleRadius = CF(mHex.shell_cover.Cover.knuckle_radius)
                                 .CrownRadius = CF(mHex.shell_cover.Cover.dish_radius)
@@ -749,7 +749,7 @@ Friend Class Application
                                     .Length = CF(mHex.shell_cover.Cover.CylinderLength)
                                 End If
                             Case Else
-                                .DishedHeadType = NORVEMEXDishedHeadType(mHex.rear_head.Cover.mType)
+                                .DishedHeadType = TEMADishedHeadType(mHex.rear_head.Cover.mType)
                                 .Thickness = CF(mHex.rear_head.Cover.Tks)
                                 .KnuckleRadius = CF(mHex.rear_head.Cover.knuckle_radius)
                                 .CrownRadius = CF(mHex.rear_head.Cover.dish_radius)
@@ -974,7 +974,7 @@ Friend Class Application
                 With m_Dataset.Component(sNIdent, "Nozzle Flange", nElev2, "")
                     .ComponentName = sNIdent
                     With .FlangeProperties
-                        .FlangeType = NORVEMEXFlangeType(CInt(mHex.aNozzle(nCnt).mType), sType)
+                        .FlangeType = TEMAFlangeType(CInt(mHex.aNozzle(nCnt).mType), sType)
                         .FlangeTypeString = sType
                         .OutsideDiameter = CF(mHex.aNozzle(nCnt).flange_OD)
                         .InsideDiameter = CF(mHex.aNozzle(nCnt).ID)
@@ -1424,9 +1424,9 @@ Friend Class Application
             ' The type letters are rebuilt from the raw model here. The "V" cone-head and "I"
             ' shell substitutions made above only affect the steps in between, such as the small
             ' channel cylinders for nozzles. They do not survive into this final code.
-            FrontHeadType = NORVEMEXFrontHeadType(mHex.front_head.mType)
-            ShellType = NORVEMEXShellType(mHex.Shell.mType)
-            RearHeadType = NORVEMEXRearHeadType(mHex.rear_head.mType)
+            FrontHeadType = TEMAFrontHeadType(mHex.front_head.mType)
+            ShellType = TEMAShellType(mHex.Shell.mType)
+            RearHeadType = TEMARearHeadType(mHex.rear_head.mType)
             .ExchangerType = FrontHeadType & ShellType & RearHeadType & "*"
 
         End With
@@ -1523,36 +1523,36 @@ Friend Class Application
     ''' codes leave it as it was. MapData reuses one sType for every flange, so FlangeTypeString can
     ''' carry the text of an earlier flange. Unknown codes return 0.
     ''' </summary>
-    Private Function NORVEMEXFlangeType(ByRef m_FlangeType As Integer, _
+    Private Function TEMAFlangeType(ByRef m_FlangeType As Integer, _
                                               ByRef sType As String) As Short
 
         Select Case m_FlangeType
             Case 1
-                NORVEMEXFlangeType = 1
+                TEMAFlangeType = 1
                 sType = "ASME fig.2.4 (1) SO"
 
             Case 2
-                NORVEMEXFlangeType = 2
+                TEMAFlangeType = 2
                 sType = "ASME fig.2.4 (1) SO"
 
             Case 3
-                NORVEMEXFlangeType = 6
+                TEMAFlangeType = 6
             Case 4
-                NORVEMEXFlangeType = 8
+                TEMAFlangeType = 8
             Case 5
-                NORVEMEXFlangeType = 9
+                TEMAFlangeType = 9
             Case 6
-                NORVEMEXFlangeType = 10
+                TEMAFlangeType = 10
             Case 7
-                NORVEMEXFlangeType = 12
+                TEMAFlangeType = 12
             Case 8
-                NORVEMEXFlangeType = 13
+                TEMAFlangeType = 13
             Case 9
-                NORVEMEXFlangeType = 15
+                TEMAFlangeType = 15
             Case 10
-                NORVEMEXFlangeType = 17
+                TEMAFlangeType = 17
             Case 11
-                NORVEMEXFlangeType = 19
+                TEMAFlangeType = 19
         End Select
 
     End Function
@@ -1561,38 +1561,38 @@ Friend Class Application
     ''' Maps dished cover codes 3, 4, 5, 11 and 12 to 0–4. Code 14, also drawn as a dished head,
     ''' returns 0.
     ''' </summary>
-    Private Function NORVEMEXDishedHeadType(ByRef m_HeadType As Integer) As Short
+    Private Function TEMADishedHeadType(ByRef m_HeadType As Integer) As Short
 
         Select Case m_HeadType
             Case 3
-                NORVEMEXDishedHeadType = 0
+                TEMADishedHeadType = 0
             Case 4
-                NORVEMEXDishedHeadType = 1
+                TEMADishedHeadType = 1
             Case 5
-                NORVEMEXDishedHeadType = 2
+                TEMADishedHeadType = 2
             Case 11
-                NORVEMEXDishedHeadType = 3
+                TEMADishedHeadType = 3
             Case 12
-                NORVEMEXDishedHeadType = 4
+                TEMADishedHeadType = 4
         End Select
     End Function
 
     ''' <summary>
     ''' Codes outside 1–5 return Nothing, which joins into the type code as an empty letter.
     ''' </summary>
-    Private Function NORVEMEXFrontHeadType(ByRef m_FrontHeadType As Integer) As String
+    Private Function TEMAFrontHeadType(ByRef m_FrontHeadType As Integer) As String
 
         Select Case m_FrontHeadType
             Case 1
-                NORVEMEXFrontHeadType = "A"
+                TEMAFrontHeadType = "A"
             Case 2
-                NORVEMEXFrontHeadType = "B"
+                TEMAFrontHeadType = "B"
             Case 3
-                NORVEMEXFrontHeadType = "C"
+                TEMAFrontHeadType = "C"
             Case 4
-                NORVEMEXFrontHeadType = "N"
+                TEMAFrontHeadType = "N"
             Case 5
-                NORVEMEXFrontHeadType = "D"
+                TEMAFrontHeadType = "D"
         End Select
 
     End Function
@@ -1600,49 +1600,49 @@ Friend Class Application
     ''' <summary>
     ''' Shell codes 0, 9 and 10 give a space so the three-letter code keeps its length.
     ''' </summary>
-    Private Function NORVEMEXShellType(ByRef m_ShellType As Integer) As String
+    Private Function TEMAShellType(ByRef m_ShellType As Integer) As String
 
         Select Case m_ShellType
             Case 0, 9, 10
-                NORVEMEXShellType = " "
+                TEMAShellType = " "
             Case 1
-                NORVEMEXShellType = "E"
+                TEMAShellType = "E"
             Case 2
-                NORVEMEXShellType = "F"
+                TEMAShellType = "F"
             Case 3
-                NORVEMEXShellType = "G"
+                TEMAShellType = "G"
             Case 4
-                NORVEMEXShellType = "H"
+                TEMAShellType = "H"
             Case 5
-                NORVEMEXShellType = "J"
+                TEMAShellType = "J"
             Case 6
-                NORVEMEXShellType = "K"
+                TEMAShellType = "K"
             Case 7
-                NORVEMEXShellType = "X"
+                TEMAShellType = "X"
             Case 8
-                NORVEMEXShellType = "I"
+                TEMAShellType = "I"
         End Select
     End Function
 
-    Private Function NORVEMEXRearHeadType(ByRef m_RearHeadType As Integer) As String
+    Private Function TEMARearHeadType(ByRef m_RearHeadType As Integer) As String
 
         Select Case m_RearHeadType
             Case 1
-                NORVEMEXRearHeadType = "L"
+                TEMARearHeadType = "L"
             Case 2
-                NORVEMEXRearHeadType = "M"
+                TEMARearHeadType = "M"
             Case 3
-                NORVEMEXRearHeadType = "N"
+                TEMARearHeadType = "N"
             Case 4
-                NORVEMEXRearHeadType = "P"
+                TEMARearHeadType = "P"
             Case 5
-                NORVEMEXRearHeadType = "S"
+                TEMARearHeadType = "S"
             Case 6
-                NORVEMEXRearHeadType = "T"
+                TEMARearHeadType = "T"
             Case 7
-                NORVEMEXRearHeadType = "U"
+                TEMARearHeadType = "U"
             Case 8
-                NORVEMEXRearHeadType = "W"
+                TEMARearHeadType = "W"
         End Select
     End Function
 
