@@ -4,7 +4,7 @@ Imports ATVSTDrawings.SPDataset
 
 ''' <summary>
 ''' Maps one engExchanger into the drawing dataset (MapData) and writes dimensions edited on the
-''' drawing back into that exchanger (ChangeDimension). Set Dataset and App before Hex_Renamed,
+''' drawing back into that exchanger (ChangeDimension). Set Dataset and App before Hex,
 ''' because assigning the exchanger maps it straight away.
 ''' </summary>
 Friend Class Application
@@ -57,9 +57,9 @@ Friend Class Application
         End Set
     End Property
 
-    Public Property Hex_Renamed() As ATVBEXStructure.engExchanger
+    Public Property Hex() As ATVBEXStructure.engExchanger
         Get
-            Hex_Renamed = mHex
+            Hex = mHex
         End Get
         Set(ByVal Value As ATVBEXStructure.engExchanger)
             mHex = Value
@@ -72,7 +72,7 @@ Friend Class Application
 
 #End Region
 
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
         m_Dataset = Nothing
         m_App = Nothing
         mHex = Nothing
@@ -1747,21 +1747,21 @@ Friend Class Application
                                 End If
 
                                 If mApp.Name = "Teams" Then
-                                    Dim sNodeName As ATVInterfacesVB.IATVScalar
+                                    Dim pDistance As ATVInterfacesVB.IATVScalar
                                     If sTempAssembly = "Shell:Saddle Support:Shell Fixed:Location" Then
-                                        sNodeName = mApp.Scalars("SupADistFaceFrTsh")
+                                        pDistance = mApp.Scalars("SupADistFaceFrTsh")
                                     ElseIf sTempAssembly = "Shell:Saddle Support:Shell Sliding:Location" Then
-                                        sNodeName = mApp.Scalars("SupBDistFaceFrTsh")
+                                        pDistance = mApp.Scalars("SupBDistFaceFrTsh")
                                     Else
                                         ' Vertical supports write to the same host value as the
                                         ' fixed saddle.
-                                        sNodeName = mApp.Scalars("SupADistFaceFrTsh")
+                                        pDistance = mApp.Scalars("SupADistFaceFrTsh")
                                     End If
-                                    If Not sNodeName Is Nothing Then
+                                    If Not pDistance Is Nothing Then
                                         ' The host receives the new distance converted forward
                                         ' again and is marked as user set.
-                                        sNodeName.ValuePureSI = CF(.support(i).Dist)
-                                        sNodeName.Source = ATVInterfacesVB.ATVDataSource.sUserSet
+                                        pDistance.ValuePureSI = CF(.support(i).Dist)
+                                        pDistance.Source = ATVInterfacesVB.ATVDataSource.sUserSet
                                     End If
                                 End If
                             End If

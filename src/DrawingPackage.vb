@@ -354,7 +354,7 @@ Partial Public Class DrawingPackage
                     ' RunSettingPlan is skipped and SaveUOM keeps its old value.
                     If mApp.Objects("BEXStructure") IsNot Nothing Then
                         If mApp.Objects("BEXStructure").Value IsNot Nothing Then
-                            mInv.Hex_Renamed = CType(mApp.Objects("BEXStructure").Value, ATVBEXStructure.engExchanger)
+                            mInv.Hex = CType(mApp.Objects("BEXStructure").Value, ATVBEXStructure.engExchanger)
                             ' UomSet counts from 1 while DefaultUOM is indexed from 0. A default
                             ' short-length unit of 2 selects exchanger units 2, and every other
                             ' value falls back to 1.

@@ -58,7 +58,7 @@ Friend Module Exchangers
         Dim mapper As New ATVDrawingPackage.Application
         mapper.Dataset = New SPDataset
         mapper.App = host
-        mapper.Hex_Renamed = CType(host.Objects("BEXStructure").Value, engExchanger)
+        mapper.Hex = CType(host.Objects("BEXStructure").Value, engExchanger)
         Return mapper
     End Function
 
