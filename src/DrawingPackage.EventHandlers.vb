@@ -62,8 +62,6 @@ Partial Public Class DrawingPackage
     End Sub
 
     Public Sub mnuSaveAs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSaveAs.Click
-        Dim iReturn As Integer
-        Dim sReturn As Boolean?
         Dim iDrawingType As ATVSTDrawings.STDrawings.eDrawingType
 
         'Gets the file name from the user
@@ -72,8 +70,7 @@ Partial Public Class DrawingPackage
         CommonDialog1Save.FileName = ""
 
         ' A cancelled dialog returns False, and nothing is saved.
-        sReturn = CommonDialog1Save.ShowDialog()
-        If sReturn Then
+        If CommonDialog1Save.ShowDialog() Then
             ' FilterIndex counts from 1 and follows the order of the Filter string, so the two
             ' must be kept in step when a format is added.
             Select Case CommonDialog1Save.FilterIndex
@@ -91,7 +88,7 @@ Partial Public Class DrawingPackage
                 ' The existing file is removed first. If SavePictureAs then fails, the old file is
                 ' already gone, and the error is only shown in a message box.
                 If System.IO.File.Exists(CommonDialog1Save.FileName) Then System.IO.File.Delete(CommonDialog1Save.FileName)
-                iReturn = STDrawings1.SavePictureAs(iDrawingType, CommonDialog1Save.FileName)
+                STDrawings1.SavePictureAs(iDrawingType, CommonDialog1Save.FileName)
 
                 'Try catch for issue 2592
             Catch ex As System.Exception
@@ -134,7 +131,7 @@ Partial Public Class DrawingPackage
 
             Case 5
                 optSP(5).IsChecked = Not optSP(5).IsChecked
-                NozzleShellIntersection((optSP(5).IsChecked))
+                NozzleShellIntersection(optSP(5).IsChecked)
 
             Case 6
                 optSP(6).IsChecked = Not optSP(6).IsChecked

@@ -360,9 +360,9 @@ Partial Public Class DrawingPackage
                             ' value falls back to 1.
                             Select Case CInt(mApp.ATVService.GetUom("LengthShort").DefaultUOM(mApp.UomSet - 1))
                                 Case 2
-                                    m_Dataset.ExchangerUnits = CStr(2)
+                                    m_Dataset.ExchangerUnits = "2"
                                 Case Else
-                                    m_Dataset.ExchangerUnits = CStr(1)
+                                    m_Dataset.ExchangerUnits = "1"
                             End Select
                             ' UOMChanged is called only when the unit set differs from the last
                             ' drawn one. Because SaveUOM starts at 0, the first drawing calls it
@@ -498,7 +498,6 @@ Partial Public Class DrawingPackage
         Dim za As Object
         Dim zb As Boolean
 
-        Dim ZY As Short
         Dim ZZX As Short
         Dim bafcut As Short
         Dim crossflow As Short
@@ -594,7 +593,7 @@ Partial Public Class DrawingPackage
         ' position, followed by one filler field.
         PrintLine(iUnit, " " & iUnitChoice.ToString("0.000000E+00") & " " & Head1.ToString("0.000000E+00") & " " & ShellType.ToString("0.000000E+00") & " " & Head2.ToString("0.000000E+00") & " " & i.ToString("0.000000E+00") & " 0.100000E-19")
 
-        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetScalar("ShlID", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetScalar("KetlID", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetScalar("TubeLng", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetResultScalar("TubePassNum", 0).Value("")).ToString("0.000000E+00")) & " " & j.ToString("0.000000E+00") & " 0.100000E-19")
+        PrintLine(iUnit, " " & CDbl(mApp.GetScalar("ShlID", 0).Value("m")).ToString("0.000000E+00") & " " & CDbl(mApp.GetScalar("KetlID", 0).Value("m")).ToString("0.000000E+00") & " " & CDbl(mApp.GetScalar("TubeLng", 0).Value("m")).ToString("0.000000E+00") & " " & CDbl(mApp.GetResultScalar("TubePassNum", 0).Value("")).ToString("0.000000E+00") & " " & j.ToString("0.000000E+00") & " 0.100000E-19")
         PrintLine(iUnit, " " & Tb2Tp.ToString("0.000000E+00") & " " & Tb1Tp.ToString("0.000000E+00") & " " & Shl2Tp.ToString("0.000000E+00") & " " & Shl1Tp.ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19")
 
         PrintLine(iUnit, "  7825.35      12082.8      16965.2     0.100000E-19 0.100000E-19 0.100000E-19")
@@ -733,18 +732,17 @@ Partial Public Class DrawingPackage
                 PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
                 PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
             Else
-                ZY = ZZX
                 Select Case ncsnm(ZZX)
                     Case 1
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case 2
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                          tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                          tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                         CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                         CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                          tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                          tbcsrel(ZZX).ToString("0.000000E+00"))
 
@@ -752,31 +750,31 @@ Partial Public Class DrawingPackage
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case 3
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & tbcsto(ZZX).ToString("0.000000E+00") & " " & tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
 
                         PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case 4
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
@@ -784,44 +782,44 @@ Partial Public Class DrawingPackage
 
                     Case 5
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19")
 
                     Case Else
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
-                        PrintLine(iUnit, " " & CStr(CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                        PrintLine(iUnit, " " & CDbl(mApp.GetArray("NozActualIDSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00") & " " & _
-                                        CStr(CDbl(mApp.GetArray("NozDiamSS", False).Values(ZY, "m")).ToString("0.000000E+00")) & " " & _
+                                        CDbl(mApp.GetArray("NozDiamSS", False).Values(ZZX, "m")).ToString("0.000000E+00") & " " & _
                                         tbcsto(ZZX).ToString("0.000000E+00") & " " & _
                                         tbcsrel(ZZX).ToString("0.000000E+00"))
 
@@ -859,8 +857,8 @@ Partial Public Class DrawingPackage
             PrintLine(iUnit, "  1.00000     0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
             PrintLine(iUnit, " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
         Else
-            PrintLine(iUnit, "  0.00000     " & bafcut.ToString("0.000000E+00") & " " & CStr(CDbl(mApp.GetResultScalar("BafCutPercDiam", 0).Value("")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetResultScalar("BafSpcCC", 0).Value("m")).ToString("0.000000E+00")) & " " & crossflow.ToString("0.000000E+00") & " " & CStr(CDbl(mApp.GetResultScalar("BafNum", 0).Value("")).ToString("0.000000E+00")))
-            PrintLine(iUnit, " " & CStr(CDbl(mApp.GetResultScalar("BafSpcIn", 0).Value("m")).ToString("0.000000E+00")) & " " & CStr(CDbl(mApp.GetResultScalar("BafSpcOut", 0).Value("m")).ToString("0.000000E+00")) & " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
+            PrintLine(iUnit, "  0.00000     " & bafcut.ToString("0.000000E+00") & " " & CDbl(mApp.GetResultScalar("BafCutPercDiam", 0).Value("")).ToString("0.000000E+00") & " " & CDbl(mApp.GetResultScalar("BafSpcCC", 0).Value("m")).ToString("0.000000E+00") & " " & crossflow.ToString("0.000000E+00") & " " & CDbl(mApp.GetResultScalar("BafNum", 0).Value("")).ToString("0.000000E+00"))
+            PrintLine(iUnit, " " & CDbl(mApp.GetResultScalar("BafSpcIn", 0).Value("m")).ToString("0.000000E+00") & " " & CDbl(mApp.GetResultScalar("BafSpcOut", 0).Value("m")).ToString("0.000000E+00") & " 0.100000E-19 0.100000E-19 0.100000E-19 0.100000E-19")
         End If
 
         PrintLine(iUnit, " %%END GEOM")
@@ -879,8 +877,6 @@ Partial Public Class DrawingPackage
     ''' the menu.
     ''' </summary>
     Private Function RunSettingPlan(ByVal startupmode As Integer) As Integer
-        Dim iReturn As Integer
-
         With STDrawings1
             .Temp_Directory = mApp.ATVService.GetTempPath
             .Mechx = True
@@ -906,8 +902,7 @@ Partial Public Class DrawingPackage
                     ' in the extra flags it sets.
                     .DisplayType = ATVSTDrawings.STDrawings.eSPDisplayType.TASC_ONLY
             End Select
-            iReturn = .Display(startupmode)
-            RunSettingPlan = iReturn
+            RunSettingPlan = .Display(startupmode)
         End With
         ' A True result from the nozzle-designation check marks the design as unsaved.
         If mInv.CheckNozzleDesignations(mApp) Then mApp.IsDirty = True
