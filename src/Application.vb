@@ -1703,7 +1703,7 @@ Friend Class Application
 
                 Case "Shell:Saddle Support:Shell Fixed:Location", "Shell:Saddle Support:Shell Sliding:Location",
                      "Shell:Vertical Support:1:Location", "Shell:Vertical Support:2:Location"
-                    For i = 0 To 3
+                    For i = 0 To NUM_SUPPORTS - 1
                         If .support(i).mType = 1 Or .support(i).mType = 2 Then
 
                             ' Saddles match on the fixed or sliding flag. Vertical support n
@@ -1769,7 +1769,7 @@ Friend Class Application
                     Next
                 Case "Shell:Saddle Support:Shell Fixed:Standout", "Shell:Saddle Support:Shell Sliding:Standout",
                      "Shell:Vertical Support:1:Standout", "Shell:Vertical Support:2:Standout"
-                    For i = 0 To 3
+                    For i = 0 To NUM_SUPPORTS - 1
                         If .support(i).mType = 1 Or .support(i).mType = 2 Then
                             If (.support(i).mType = 1 And sTempAssembly = "Shell:Saddle Support:Shell Fixed:Standout" And
                                 mHex.support(i).IDFixSlide = 1) Or (.support(i).mType = 1 And
